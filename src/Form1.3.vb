@@ -89,6 +89,8 @@ Partial Public Class Form1
             ' On an update the language is already taken from the registry, so Form2 is not
             ' needed.
             If isUpdate = 1 Then GoTo skipForm2
+            ' Only Form2's OK resets it, so closing the dialog any other way ends the setup.
+            cancelInst = 1
             Form2.Timer2.Enabled = True
             Form2.ShowDialog()
             If cancelInst = 1 Then
