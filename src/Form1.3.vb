@@ -9,8 +9,8 @@ Partial Public Class Form1
     Dim bringOnTop
     Dim ver As String
     Dim pats_chk As String
-    Dim dn(), md5() As String
-    Dim flen()
+    Dim dn(60), md5(60) As String
+    Dim flen(60)
 
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs)
         ' Any failing step below moves on to the next line instead of aborting the load. The write

@@ -120,6 +120,86 @@ Partial Public Class Form1
         End If
     End Sub
 
+    ''' <summary>
+    ''' Installs the package into TextBox1.Text & verinfo, the folder that Button2 later starts the
+    ''' application from, and shows the finish page.
+    ''' </summary>
+    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
+        On Error Resume Next
+        Timer1.Enabled = False
+        Dim target As String = TextBox1.Text & verinfo
+        ' An older OCx64.exe version in the stored folder is removed first. removeOCx64 clears the
+        ' Boot settings, so they are written anew below.
+        Dim oldInst As String = GetSetting("Operation Center x64 Platform", "Boot", "Dir", "")
+        Dim replaced As Boolean = My.Computer.FileSystem.FileExists(oldInst & "OCx64.exe")
+        If replaced Then
+            removeOCx64(oldInst)
+            removeOC16()
+        End If
+        My.Computer.FileSystem.CreateDirectory(target)
+
+        ' The files follow the manifest from byte beginL on, flen(i) bytes each, in its order.
+        Dim package() As Byte = My.Computer.FileSystem.ReadAllBytes(My.Application.Info.DirectoryPath & "\OCx64-x86-package")
+        Dim pos As Long = beginL
+        For i As Integer = 1 To 60
+            Dim part(flen(i) - 1) As Byte
+            Array.Copy(package, pos, part, 0, flen(i))
+            pos = pos + flen(i)
+            If LCase(BitConverter.ToString(Security.Cryptography.MD5.Create().ComputeHash(part)).Replace("-", "")) <> md5(i) Then
+                If lang.Text = "1" Then
+                    MsgBox("The installation package is damaged. Setup will be aborted.", MsgBoxStyle.Critical, Me.Text)
+                Else
+                    MsgBox("Das Installationspaket ist beschädigt. Setup wird abgebrochen.", MsgBoxStyle.Critical, Me.Text)
+                End If
+                readyToQuit = 1
+                Application.Exit()
+                Exit Sub
+            End If
+            ' Names such as "Example Images\x.jpg" need their sub-folder first.
+            My.Computer.FileSystem.CreateDirectory(target & Strings.Left(dn(i), InStrRev(dn(i), "\")))
+            My.Computer.FileSystem.WriteAllBytes(target & dn(i), part, False)
+            ProgressBar1.Value = i
+            Application.DoEvents()
+        Next
+
+        ' The privacy record is written on a fresh install, or when the stored one failed its check;
+        ' decpats reads it back on the next update.
+        If isUpdate <> 1 Or write_pa = 1 Then
+            FileOpen(2, target & "OCx64-x86.pa", OpenMode.Output)
+            PrintLine(2, pats)
+            FileClose(2)
+        End If
+        SaveSetting("Operation Center x64 Platform", "Boot", "Dir", target)
+        SaveSetting("Operation Center x64 Platform", "Boot", "Version", ver)
+        SaveSetting("Operation Center x64 Platform", "Boot", "Update", datum)
+        If lang.Text = "1" Then
+            SaveSetting("Operation Center x64 Platform", "Boot", "Language", "EN")
+        Else
+            SaveSetting("Operation Center x64 Platform", "Boot", "Language", "DE")
+        End If
+
+        ' The finish page. With no design stored, Button2 keeps its Next caption, so its first press
+        ' offers the design choice.
+        If lang.Text = "1" Then
+            Label5.Text = "The installation is complete."
+            Label4.Text = "Find out more about Operation Center:"
+            LinkLabel3.Text = "Show information"
+        Else
+            Label5.Text = "Die Installation ist abgeschlossen."
+            ' LinkLabel3 starts the migration tool when its text begins with "Ja,".
+            If replaced Then
+                Label4.Text = "Möchten Sie Ihre Daten aus der älteren Version übernehmen?"
+                LinkLabel3.Text = "Ja, den Migrationsassistenten starten"
+            End If
+        End If
+        Label4.Visible = True : LinkLabel3.Visible = True
+        If GetSetting("Operation Center x64 Platform", "Settings", "Design", "_notset") <> "_notset" Then
+            If lang.Text = "1" Then Button2.Text = "Finish" Else Button2.Text = "Beenden"
+            CheckBox2.Visible = True
+        End If
+        Button2.Enabled = True
+    End Sub
+
     Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
         On Error Resume Next
         ' One-shot timer: it disables itself on its first tick.

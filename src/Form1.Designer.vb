@@ -47,21 +47,21 @@ Partial Public Class Form1
         Step3 = New Panel With {.Location = Step0.Location, .Size = Step0.Size, .Visible = False}
         Label5 = New Label With {.Text = "Die Anwendung wird installiert – bitte haben Sie einen Augenblick Geduld.", .Location = New Point(20, 12), .AutoSize = True}
         ProgressBar1 = New ProgressBar With {.Location = New Point(20, 40), .Size = New Size(598, 18), .Maximum = 60}
-        Tafel = New Panel With {.Location = New Point(20, 70), .Size = New Size(598, 140), .BackColor = Color.WhiteSmoke, .Visible = False}
-        Label8 = New Label With {.Text = "Mit Operation Center verwalten Sie Ihre Dateien intuitiv und komfortabel." & vbNewLine & "Optimierter Programmcode und modernste Technologien" & vbNewLine & "sorgen für eine sehr hohe Geschwindigkeit bei Dateioperationen." & vbNewLine & vbNewLine & "Operation Center hat ZIP-Unterstützung an Bord. Sie können damit auch andere" & vbNewLine & "Archivformate entpacken, wenn bestimmte Packprogramme auf Ihrem PC installiert sind." & vbNewLine & vbNewLine & "Operation Center enthält Werkzeuge für verschiedene Zwecke, etwa einen Editor für" & vbNewLine & "Textdateien, Dokumente und Bilder, eine Fotoverwaltung, verschiedene Assistenten und" & vbNewLine & "Funktionen zur Wartung Ihres PCs.", .Location = New Point(10, 6), .AutoSize = True}
+        Tafel = New Panel With {.Location = New Point(20, 70), .Size = New Size(598, 148), .BackColor = Color.WhiteSmoke, .Visible = False}
+        Label8 = New Label With {.Text = "Mit Operation Center verwalten Sie Ihre Dateien intuitiv und komfortabel." & vbNewLine & "Optimierter Programmcode und modernste Technologien" & vbNewLine & "sorgen für eine sehr hohe Geschwindigkeit bei Dateioperationen." & vbNewLine & vbNewLine & "Operation Center hat ZIP-Unterstützung an Bord. Sie können damit auch andere" & vbNewLine & "Archivformate entpacken, wenn bestimmte Packprogramme auf Ihrem PC installiert sind." & vbNewLine & vbNewLine & "Operation Center enthält Werkzeuge für verschiedene Zwecke, etwa einen Editor für" & vbNewLine & "Textdateien, Dokumente und Bilder, eine Fotoverwaltung, verschiedene Assistenten und" & vbNewLine & "Funktionen zur Wartung Ihres PCs.", .Location = New Point(10, 4), .AutoSize = True}
         Tafel.Controls.Add(Label8)
-        Label4 = New Label With {.Text = "Erfahren Sie mehr über Operation Center:", .Location = New Point(20, 220), .AutoSize = True, .Visible = False}
-        LinkLabel3 = New LinkLabel With {.Text = "Informationen anzeigen", .Location = New Point(20, 240), .Size = New Size(500, 16), .Visible = False}
-        colorPanel = New Panel With {.Location = New Point(20, 220), .Size = New Size(598, 60), .Visible = False}
+        Label4 = New Label With {.Text = "Erfahren Sie mehr über Operation Center:", .Location = New Point(20, 224), .AutoSize = True, .Visible = False}
+        LinkLabel3 = New LinkLabel With {.Text = "Informationen anzeigen", .Location = New Point(20, 242), .Size = New Size(500, 16), .Visible = False}
+        colorPanel = New Panel With {.Location = New Point(20, 224), .Size = New Size(598, 60), .Visible = False}
         Label14 = New Label With {.Text = "Welches Design möchten Sie verwenden?" & vbNewLine & "Unter ""Extras - Einstellungen - Look && Feel"" finden Sie weitere Designs.", .Location = New Point(0, 0), .AutoSize = True}
         PictureBox1 = New PictureBox With {.Location = New Point(0, 30), .Size = New Size(50, 28), .BackColor = Color.DimGray, .Visible = False, .Cursor = Cursors.Hand}
         PictureBox2 = New PictureBox With {.Location = New Point(60, 30), .Size = New Size(50, 28), .BackColor = Color.SteelBlue, .Visible = False, .Cursor = Cursors.Hand}
         PictureBox3 = New PictureBox With {.Location = New Point(120, 30), .Size = New Size(50, 28), .BackColor = Color.Gainsboro, .Visible = False, .Cursor = Cursors.Hand}
         colorPanel.Controls.AddRange(New Control() {Label14, PictureBox1, PictureBox2, PictureBox3})
-        CheckBox2 = New CheckBox With {.Text = "Operation Center jetzt starten", .Location = New Point(240, 284), .AutoSize = True, .Checked = True, .Visible = False}
+        CheckBox2 = New CheckBox With {.Text = "Operation Center jetzt starten", .Location = New Point(240, 288), .AutoSize = True, .Checked = True, .Visible = False}
         ' Button2 moves Label16 down by LinkLabel3's bottom less PictureBox2's before showing it.
-        Label16 = New Label With {.Text = "Hinweis: Sie können Operation Center über die gleichnamige Programmgruppe" & vbNewLine & "im Windows-Startmenü deinstallieren.", .Location = New Point(20, 114), .AutoSize = True, .Visible = False}
-        Label7 = New Label With {.Text = "Operation Center wird sofort gestartet...", .Location = New Point(20, 342), .AutoSize = True, .Visible = False}
+        Label16 = New Label With {.Text = "Hinweis: Sie können Operation Center über die gleichnamige Programmgruppe" & vbNewLine & "im Windows-Startmenü deinstallieren.", .Location = New Point(20, 112), .AutoSize = True, .Visible = False}
+        Label7 = New Label With {.Text = "Operation Center wird sofort gestartet...", .Location = New Point(20, 345), .AutoSize = True, .Visible = False}
         Step3.Controls.AddRange(New Control() {Label5, ProgressBar1, Tafel, Label4, LinkLabel3, colorPanel, CheckBox2, Label16, Label7})
 
         ' Hidden helpers.
