@@ -33,7 +33,9 @@ Public Class SetupTests
 
     Private Sub dialogs_Tick(sender As Object, e As EventArgs) Handles dialogs.Tick
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            If TypeOf f Is Form2 Then
+            If TypeOf f Is Form2 And language Is Nothing Then
+                f.Close()
+            ElseIf TypeOf f Is Form2 Then
                 DirectCast(f, Form2).RadioButton2.Checked = (language = "English")
                 DirectCast(f, Form2).Button1.PerformClick()
             ElseIf f.GetType().Name = "MessageBoxForm" Then
@@ -67,6 +69,15 @@ Public Class SetupTests
 
     Private Function Boot(name As String) As String
         Return GetSetting(Key, "Boot", name, "")
+    End Function
+
+    ''' <summary>An install of this application in home/name, stored as the setup stores it.</summary>
+    Private Function StoredInstall(name As String, update As String) As String
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(home, name)).FullName & "/"
+        IO.File.WriteAllText(dir & "OCx64-x86.exe", "old")
+        SaveSetting(Key, "Boot", "Dir", dir)
+        SaveSetting(Key, "Boot", "Update", update)
+        Return dir
     End Function
 
     ''' <summary>Welcome → licence → folder → install, then waits for the finish page or the end.</summary>
@@ -103,6 +114,25 @@ Public Class SetupTests
         Assert.Equal("Next", f.Button2.Text)
         Assert.Equal("01.12.2026", GetType(Form1).GetField("datum", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
         Assert.Equal("17.3.0", GetType(Form1).GetField("ver", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+    End Sub
+
+    <Fact>
+    Sub ClosingTheLanguageDialogEndsTheSetup()
+        language = Nothing
+        Dim f = Start()
+        Assert.Equal(0, f.Opacity)
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    <Fact>
+    Sub LinksOpenThroughTheShell()
+        Dim log = IO.Path.Combine(home, "stand-ins.log")
+        IO.File.Delete(log)
+        Environment.SetEnvironmentVariable("PATH", IO.Path.GetFullPath(IO.Path.Combine(setupDir, "../../../../stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim f = Start()
+        ClickLink(f.LinkLabel4)
+        Pump(Function() IO.File.Exists(log))
+        Assert.Contains("https://www.vendor.example/datenschutz.php", IO.File.ReadAllText(log))
     End Sub
 
     <Fact>
@@ -200,11 +230,8 @@ Public Class SetupTests
 
     <Fact>
     Sub StoredInstallUpdatesInEnglishWithoutLicenceAndFolderPages()
-        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(home, "stored")).FullName & "/"
-        IO.File.WriteAllText(dir & "OCx64-x86.exe", "old")
-        SaveSetting(Key, "Boot", "Dir", dir)
+        Dim dir = StoredInstall("stored", "01.06.2026")
         SaveSetting(Key, "Boot", "Language", "EN")
-        SaveSetting(Key, "Boot", "Update", "01.06.2026")
         Dim f = Start()
         Assert.Equal("1", f.lang.Text)
         Assert.Equal("Choose ""Next"" to install the update of 01.12.2026.", f.Label11.Text)
@@ -219,6 +246,17 @@ Public Class SetupTests
         Assert.Equal(PackageFiles().Last().Value, IO.File.ReadAllBytes(dir & "OCx64-x86.exe"))
         Assert.Equal(dir, Boot("Dir"))
         Assert.Equal("EN", Boot("Language"))
+    End Sub
+
+    <Fact>
+    Sub RefusedRepairEndsTheSetup()
+        Dim dir = StoredInstall("repair", "01.12.2026")
+        answer = "No"
+        Dim f = Start()
+        f.Button2.PerformClick()
+        Assert.Equal(1, boxes)
+        Assert.True(f.IsDisposed)
+        Assert.Equal("old", IO.File.ReadAllText(dir & "OCx64-x86.exe"))
     End Sub
 
     <Fact>
