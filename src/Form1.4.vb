@@ -42,16 +42,16 @@ Partial Public Class Form1
         On Error Resume Next
         ' Attributes are reset before every Kill; any step that fails is skipped and the rest
         ' still run.
-        SetAttr(p & "Example Images\*.jpg", vbNormal)
+        For Each f As String In IO.Directory.GetFiles(p & "Example Images\", "*.jpg") : SetAttr(f, vbNormal) : Next
         Kill(p & "Example Images\*.jpg")
 
-        SetAttr(p & "OC*.exe", vbNormal)
+        For Each f As String In IO.Directory.GetFiles(p, "OC*.exe") : SetAttr(f, vbNormal) : Next
         Kill(p & "OC*.exe")
 
-        SetAttr(p & "OC*.exe.manifest", vbNormal)
+        For Each f As String In IO.Directory.GetFiles(p, "OC*.exe.manifest") : SetAttr(f, vbNormal) : Next
         Kill(p & "OC*.exe.manifest")
 
-        SetAttr(p & "File_ext*", vbNormal)
+        For Each f As String In IO.Directory.GetFiles(p, "File_ext*") : SetAttr(f, vbNormal) : Next
         Kill(p & "File_ext*")
 
         SetAttr(p & "Folder.ico", vbNormal)
@@ -66,7 +66,7 @@ Partial Public Class Form1
         SetAttr(p & "OCx64.pa", vbNormal)
         Kill(p & "OCx64.pa")
 
-        SetAttr(p & "Sound*", vbNormal)
+        For Each f As String In IO.Directory.GetFiles(p, "Sound*") : SetAttr(f, vbNormal) : Next
         Kill(p & "Sound*")
 
         SetAttr(p & "zip", vbNormal)
