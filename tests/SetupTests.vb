@@ -131,7 +131,7 @@ Public Class SetupTests
         Environment.SetEnvironmentVariable("PATH", IO.Path.GetFullPath(IO.Path.Combine(setupDir, "../../../../stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
         Dim f = Start()
         ClickLink(f.LinkLabel4)
-        Pump(Function() IO.File.Exists(log))
+        Pump(Function() IO.File.Exists(log) AndAlso IO.File.ReadAllText(log).EndsWith(vbLf))
         Assert.Contains("https://www.vendor.example/datenschutz.php", IO.File.ReadAllText(log))
     End Sub
 
@@ -293,7 +293,7 @@ Public Class SetupTests
         Assert.Equal(home & "\Operation Center x64 Platform\", Boot("Dir"))
         Assert.StartsWith("Ja,", f.LinkLabel3.Text)
         ClickLink(f.LinkLabel3)
-        Pump(Function() IO.File.Exists(IO.Path.Combine(home, "stand-ins.log")))
+        Pump(Function() IO.File.Exists(IO.Path.Combine(home, "stand-ins.log")) AndAlso IO.File.ReadAllText(IO.Path.Combine(home, "stand-ins.log")).EndsWith(vbLf))
         Assert.StartsWith("Migration.exe", IO.File.ReadAllText(IO.Path.Combine(home, "stand-ins.log")))
     End Sub
 
