@@ -250,7 +250,7 @@ skipForm2:
         FileOpen(1, instCustomPath & "~write_test", OpenMode.Output)
         PrintLine(1, "___")
         FileClose(1)
-        IO.File.SetAttributes(instCustomPath & "~write_test", 0)
+        IO.File.SetAttributes(instCustomPath & "~write_test", FileAttribute.Normal)
         My.Computer.FileSystem.DeleteFile(instCustomPath & "~write_test")
 
         If Err.Number > 0 Then GoTo skipCustomPath

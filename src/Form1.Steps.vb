@@ -35,7 +35,7 @@ Partial Public Class Form1
                 ' end with a separator for the concatenation to work.
                 ChDrive(Microsoft.VisualBasic.Left(TextBox1.Text, 2))
                 ChDir(Me.TextBox1.Text & verinfo)
-                Shell(Me.TextBox1.Text & verinfo & "OCx64-x86.exe", 1)
+                Shell(Me.TextBox1.Text & verinfo & "OCx64-x86.exe", AppWinStyle.NormalFocus)
             Else
                 Do
                     System.Windows.Forms.Application.DoEvents()
@@ -67,9 +67,9 @@ Partial Public Class Form1
                 If lang.Text = "1" Then mixini = 6800
                 If Len(RichTextBox1.Text) < mixini Then
                     If lang.Text = "1" Then
-                        MsgBox("The installation package is damaged. Setup will be aborted.", 16, Me.Text)
+                        MsgBox("The installation package is damaged. Setup will be aborted.", MsgBoxStyle.Critical, Me.Text)
                     Else
-                        MsgBox("Das Installationspaket ist beschädigt. Setup wird abgebrochen.", 16, Me.Text)
+                        MsgBox("Das Installationspaket ist beschädigt. Setup wird abgebrochen.", MsgBoxStyle.Critical, Me.Text)
                     End If
                     readyToQuit = 1
                     System.Windows.Forms.Application.Exit()
@@ -110,12 +110,11 @@ Partial Public Class Form1
             End If
             Exit Sub
 90:
-            ' A stored Update value equal to datum means this same update is already installed. 36
-            ' is the question icon (32) plus Yes/No buttons (4).
+            ' A stored Update value equal to datum means this same update is already installed.
             If datum = GetSetting("Operation Center x64 Platform", "Boot", "Update", "") Then
                 Dim AllDeleteUnknown As String = "Dieses Update ist bereits installiert. Möchten Sie die vorhandene Installation reparieren?"
                 If lang.Text = "1" Then AllDeleteUnknown = "This update is already installed. Do you want to repair the existing installation?"
-                Dim answer As MsgBoxResult = MsgBox(AllDeleteUnknown, 36 + 0, Me.Text)
+                Dim answer As MsgBoxResult = MsgBox(AllDeleteUnknown, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Me.Text)
                 If answer = MsgBoxResult.No Then
                     readyToQuit = 1
                     System.Windows.Forms.Application.Exit()
@@ -170,9 +169,9 @@ Partial Public Class Form1
         If ProgressBar1.Value > 1 Then e.Cancel = True : Exit Sub
         Dim answer As Object
         If lang.Text = "1" Then
-            answer = MsgBox("Do you really want to abort the installation?", 36 + 0, Me.Text)
+            answer = MsgBox("Do you really want to abort the installation?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Me.Text)
         Else
-            answer = MsgBox("Möchten Sie die Installation wirklich abbrechen?", 36 + 0, Me.Text)
+            answer = MsgBox("Möchten Sie die Installation wirklich abbrechen?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Me.Text)
         End If
         If answer = MsgBoxResult.No Then e.Cancel = True : Exit Sub
         quitting = 1
