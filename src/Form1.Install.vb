@@ -5,16 +5,16 @@ Imports System.IO
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim mft, oldX, oldY As Object
+    Dim fadeStep, oldX, oldY As Object
     Public Sub removeOC16()
         On Error Resume Next
-        Dim namex64 = ""
+        Dim profileDir = ""
         Dim iLen As Integer
         ' Walks back from the end of the Documents path to its last backslash and keeps everything
         ' up to it, e.g. C:\Users\x\Documents becomes C:\Users\x\, the folder that holds AppData.
         For iLen = Len(FileIO.SpecialDirectories.MyDocuments) To 1 Step -1
             If Strings.Right(Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen), 1) = "\" Then
-                namex64 = Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen)
+                profileDir = Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen)
                 Exit For
             End If
         Next iLen
@@ -26,13 +26,13 @@ Partial Public Class Form1
         System.IO.File.Delete((My.Computer.FileSystem.SpecialDirectories.Desktop) & "\Operation Center 16 Premium (als Administrator).lnk")
         System.IO.File.Delete((My.Computer.FileSystem.SpecialDirectories.Desktop) & "\SELRINO Tools.lnk")
 
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium.lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium (als Administrator).lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium (as Administrator).lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Wartung des PCs.lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Maintenance of the PC.lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium deinstallieren.lnk")
-        System.IO.File.Delete(namex64 & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Uninstall Operation Center 16 Premium.lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium.lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium (als Administrator).lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium (as Administrator).lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Wartung des PCs.lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Maintenance of the PC.lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Operation Center 16 Premium deinstallieren.lnk")
+        System.IO.File.Delete(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center\Uninstall Operation Center 16 Premium.lnk")
     End Sub
 
     ''' <summary>
@@ -86,28 +86,28 @@ Partial Public Class Form1
         System.IO.File.SetAttributes((My.Computer.FileSystem.SpecialDirectories.Desktop) & "\Operation Center x64 Prof. (als Administrator).lnk", FileAttribute.Normal)
         My.Computer.FileSystem.DeleteFile((My.Computer.FileSystem.SpecialDirectories.Desktop) & "\Operation Center x64 Prof. (als Administrator).lnk")
 
-        Dim namex64x = ""
+        Dim profileDir = ""
         Dim iLen As Integer
         For iLen = Len(FileIO.SpecialDirectories.MyDocuments) To 1 Step -1
             If Strings.Right(Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen), 1) = "\" Then
-                namex64x = Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen)
+                profileDir = Strings.Left(FileIO.SpecialDirectories.MyDocuments, iLen)
                 Exit For
             End If
         Next iLen
         ' Without a backslash in the Documents path there is no profile prefix, so the Start Menu
         ' cleanup is skipped.
-        If Len(namex64x) > 0 Then
-            System.IO.File.SetAttributes(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Professional.lnk", FileAttribute.Normal)
-            System.IO.File.SetAttributes(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (as Administrator).lnk", FileAttribute.Normal)
-            System.IO.File.SetAttributes(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (als Administrator).lnk", FileAttribute.Normal)
-            System.IO.File.SetAttributes(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. deinstallieren.lnk", FileAttribute.Normal)
-            System.IO.File.SetAttributes(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Uninstall Operation Center x64 Prof..lnk", FileAttribute.Normal)
-            My.Computer.FileSystem.DeleteFile(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Professional.lnk")
-            My.Computer.FileSystem.DeleteFile(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (as Administrator).lnk")
-            My.Computer.FileSystem.DeleteFile(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (als Administrator).lnk")
-            My.Computer.FileSystem.DeleteFile(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. deinstallieren.lnk")
-            My.Computer.FileSystem.DeleteFile(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Uninstall Operation Center x64 Prof..lnk")
-            My.Computer.FileSystem.DeleteDirectory(namex64x & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\", FileIO.DeleteDirectoryOption.ThrowIfDirectoryNonEmpty)
+        If Len(profileDir) > 0 Then
+            System.IO.File.SetAttributes(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Professional.lnk", FileAttribute.Normal)
+            System.IO.File.SetAttributes(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (as Administrator).lnk", FileAttribute.Normal)
+            System.IO.File.SetAttributes(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (als Administrator).lnk", FileAttribute.Normal)
+            System.IO.File.SetAttributes(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. deinstallieren.lnk", FileAttribute.Normal)
+            System.IO.File.SetAttributes(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Uninstall Operation Center x64 Prof..lnk", FileAttribute.Normal)
+            My.Computer.FileSystem.DeleteFile(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Professional.lnk")
+            My.Computer.FileSystem.DeleteFile(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (as Administrator).lnk")
+            My.Computer.FileSystem.DeleteFile(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. (als Administrator).lnk")
+            My.Computer.FileSystem.DeleteFile(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Operation Center x64 Prof. deinstallieren.lnk")
+            My.Computer.FileSystem.DeleteFile(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\Uninstall Operation Center x64 Prof..lnk")
+            My.Computer.FileSystem.DeleteDirectory(profileDir & "AppData\Roaming\Microsoft\Windows\Start Menu\Programs\Operation Center x64 Professional\", FileIO.DeleteDirectoryOption.ThrowIfDirectoryNonEmpty)
         End If
         ' The whole Boot section is cleared first, so Language is the only value left in it
         ' afterwards.
@@ -250,7 +250,7 @@ Partial Public Class Form1
         On Error Resume Next
         Cursor = Cursors.WaitCursor
         ' Quotes are removed so the link stays a single quoted argument to explorer.
-        Shell("explorer " & Chr(34) & Replace(e.LinkText.ToString(), Chr(34), "") & Chr(34), AppWinStyle.NormalFocus)
+        Shell("explorer " & Chr(34) & Replace(e.LinkText, Chr(34), "") & Chr(34), AppWinStyle.NormalFocus)
         Cursor = Cursors.Arrow
     End Sub
 
@@ -288,37 +288,37 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub decpats(ipats As String)
         On Error Resume Next
-        Dim cnt1, cnt2, cnt3, cnt4 As Integer
+        Dim sw, pos, picks, extra As Integer
         Dim chk As String
-        cnt1 = 0
+        sw = 0
         chk = ""
-        cnt3 = 0
-        ' Changing cnt2 inside the For body is allowed in VB; Next then adds its own 1, so after
+        picks = 0
+        ' Changing pos inside the For body is allowed in VB; Next then adds its own 1, so after
         ' the 1st pick at 1 the next read is at 1 + 1 + 1 = 3.
-        For cnt2 = 1 To Len(ipats)
-            cnt4 = 0
-            ' cnt1 flips after every pick, so consecutive picks alternate between -1 and +1
+        For pos = 1 To Len(ipats)
+            extra = 0
+            ' sw flips after every pick, so consecutive picks alternate between -1 and +1
             ' regardless of how far apart they are.
-            If cnt1 = 1 Then
-                chk = chk & Chr(Asc(Strings.Right(Strings.Left(ipats, cnt2), 1)) - 1)
+            If sw = 1 Then
+                chk = chk & Chr(Asc(Strings.Right(Strings.Left(ipats, pos), 1)) - 1)
 
-                cnt3 = cnt3 + 1
-                cnt2 = cnt2 + cnt3
-                ' The +12 replaces the +7 rather than adding to it, because cnt4 is reset to 0 at
+                picks = picks + 1
+                pos = pos + picks
+                ' The +12 replaces the +7 rather than adding to it, because extra is reset to 0 at
                 ' the top of each pass.
-                If cnt3 > 4 Then cnt4 = 7
-                If cnt3 > 8 Then cnt4 = 12
-                cnt2 = cnt2 + cnt4
-                cnt1 = 0
+                If picks > 4 Then extra = 7
+                If picks > 8 Then extra = 12
+                pos = pos + extra
+                sw = 0
             Else
-                chk = chk & Chr(Asc(Strings.Right(Strings.Left(ipats, cnt2), 1)) + 1)
+                chk = chk & Chr(Asc(Strings.Right(Strings.Left(ipats, pos), 1)) + 1)
 
-                cnt3 = cnt3 + 1
-                cnt2 = cnt2 + cnt3
-                If cnt3 > 4 Then cnt4 = 7
-                If cnt3 > 8 Then cnt4 = 12
-                cnt2 = cnt2 + cnt4
-                cnt1 = 1
+                picks = picks + 1
+                pos = pos + picks
+                If picks > 4 Then extra = 7
+                If picks > 8 Then extra = 12
+                pos = pos + extra
+                sw = 1
             End If
         Next
         pats_chk = chk
@@ -434,11 +434,11 @@ Partial Public Class Form1
 
     Private Sub Timer7_Tick(sender As Object, e As EventArgs) Handles Timer7.Tick
         On Error Resume Next
-        ' mft starts as Nothing, which late-bound addition treats as 0, so opacity rises 0.1 per
-        ' tick and the timer stops at full opacity after 10 ticks.
-        mft = mft + 1
-        Me.Opacity = mft / 10
-        If mft = 10 Then Timer7.Enabled = False
+        ' fadeStep starts as Nothing, which late-bound addition treats as 0, so opacity rises 0.1
+        ' per tick and the timer stops at full opacity after 10 ticks.
+        fadeStep = fadeStep + 1
+        Me.Opacity = fadeStep / 10
+        If fadeStep = 10 Then Timer7.Enabled = False
     End Sub
 
     Private Sub dekorGrid_MouseDown(sender As Object, e As MouseEventArgs) Handles dekorGrid.MouseDown

@@ -138,12 +138,12 @@ skipForm2:
             Label16.Text = "Note: You can uninstall Operation Center via the program group" & vbNewLine & "of the same name in the Windows Start menu."
             CheckBox1.Text = "I accept the agreement"
             LinkLabel1.Text = "Change installation path"
-            Dim LinkLabel1pos As Integer
+            Dim LinkLabel2Right As Integer
             ' The right edge is recorded before the text changes the width, so "Reset standard"
             ' stays right-aligned under its new length.
-            LinkLabel1pos = (LinkLabel2.Left + LinkLabel2.Width)
+            LinkLabel2Right = (LinkLabel2.Left + LinkLabel2.Width)
             LinkLabel2.Text = "Reset standard"
-            LinkLabel2.Left = LinkLabel1pos - LinkLabel2.Width
+            LinkLabel2.Left = LinkLabel2Right - LinkLabel2.Width
             If isUpdate = 1 Then
                 Label5.Text = "Installing the update – Please wait a moment."
             Else

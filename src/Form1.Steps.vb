@@ -63,9 +63,9 @@ Partial Public Class Form1
             If curStep = 0 Then
                 ' A minimum licence text length is the package integrity check: 6800 characters
                 ' for English ("1") and 6500 for German.
-                Dim mixini As Integer = 6500
-                If lang.Text = "1" Then mixini = 6800
-                If Len(RichTextBox1.Text) < mixini Then
+                Dim minTextLength As Integer = 6500
+                If lang.Text = "1" Then minTextLength = 6800
+                If Len(RichTextBox1.Text) < minTextLength Then
                     If lang.Text = "1" Then
                         MsgBox("The installation package is damaged. Setup will be aborted.", MsgBoxStyle.Critical, Me.Text)
                     Else
@@ -100,7 +100,7 @@ Partial Public Class Form1
                         isUpdate = 0
                     End If
                     ' A valid update skips the licence and folder steps.
-                    If isUpdate = 1 Then GoTo 90
+                    If isUpdate = 1 Then GoTo installUpdate
                 End If
                 Step0.Visible = False : Step1.Visible = True : Button2.Enabled = False : curStep = 1
             ElseIf curStep = 1 Then
@@ -109,12 +109,12 @@ Partial Public Class Form1
                 Step2.Visible = False : Step3.Visible = True : Timer1.Enabled = True : Button2.Enabled = False : curStep = 3
             End If
             Exit Sub
-90:
+installUpdate:
             ' A stored Update value equal to datum means this same update is already installed.
             If datum = GetSetting("Operation Center x64 Platform", "Boot", "Update", "") Then
-                Dim AllDeleteUnknown As String = "Dieses Update ist bereits installiert. Möchten Sie die vorhandene Installation reparieren?"
-                If lang.Text = "1" Then AllDeleteUnknown = "This update is already installed. Do you want to repair the existing installation?"
-                Dim answer As MsgBoxResult = MsgBox(AllDeleteUnknown, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Me.Text)
+                Dim question As String = "Dieses Update ist bereits installiert. Möchten Sie die vorhandene Installation reparieren?"
+                If lang.Text = "1" Then question = "This update is already installed. Do you want to repair the existing installation?"
+                Dim answer As MsgBoxResult = MsgBox(question, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Me.Text)
                 If answer = MsgBoxResult.No Then
                     readyToQuit = 1
                     System.Windows.Forms.Application.Exit()
